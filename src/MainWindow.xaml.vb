@@ -298,7 +298,7 @@ Public Class MainWindow
                 ' then sent the other colour.
                 Dim ndx As Integer = rndGen.Next(0, 2)
                 pieceColor = imgColors(ndx)
-                Threading.Thread.Sleep(4000)
+                System.Threading.Thread.Sleep(4000)
                 WaitResponseGrid.Visibility = Visibility.Hidden
                 If pieceColor = "White" Then
                     channel.AssignOpponentColor("Black")
