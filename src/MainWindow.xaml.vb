@@ -349,6 +349,7 @@ Public Class MainWindow
 
             For Each peerApp In peerApps
                 If peerApp.Id = New Guid("faad461e-4d07-4ddb-99f2-94da5caa1124") Then
+                    PeerCollaboration.UnregisterApplication(peerApp, PeerApplicationRegistrationType.CurrentUser)
                     Exit For
                 End If
             Next
