@@ -231,9 +231,9 @@ Public Class ChessRules
                 For Each ChessPiece As UIElement In piecesCanvas.Children
                     Dim pieceX As Double = Canvas.GetLeft(ChessPiece)
                     Dim PieceY As Double = Canvas.GetTop(ChessPiece)
-                    ' For a two-square pawn move, any piece in the starting file one row from the
-                    ' target undoes it.
-                    If pieceX = InitPieceX And Math.Abs(PieceY - rctY) = 44 = True Then
+                    ' For a two-square pawn move, a piece on the square the pawn passes over
+                    ' undoes it.
+                    If pieceX = InitPieceX And PieceY = (InitPieceY + rctY) / 2 Then
                         UndoMove(selectedPiece)
                     End If
                 Next
