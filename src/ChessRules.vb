@@ -27,9 +27,9 @@ Public Class ChessRules
         ' Each type block applies Move only when its pattern matches. Otherwise the piece stays
         ' put, and the later checks still run.
         If TypeOf selectedPiece Is WhiteKing = True Or TypeOf selectedPiece Is BlackKing = True Then
-            If rctY - InitPieceY = 44 = True Or rctY - InitPieceY = -44 Then
+            If (rctY - InitPieceY = 44 = True Or rctY - InitPieceY = -44) And Math.Abs(rctX - InitPieceX) <= 44 Then
                 Move(selectedPiece, rctX, rctY)
-            ElseIf rctX - InitPieceX = 44 = True Or rctX - InitPieceX = -44 Then
+            ElseIf (rctX - InitPieceX = 44 = True Or rctX - InitPieceX = -44) And rctY = InitPieceY Then
                 Move(selectedPiece, rctX, rctY)
             End If
         End If

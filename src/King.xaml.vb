@@ -22,7 +22,7 @@ Public Class BlackKing
             Return castled
         End Get
         Set(ByVal value As Boolean)
-            castled = True
+            castled = value
         End Set
     End Property
 
@@ -48,7 +48,7 @@ Public Class WhiteKing
             Return castled
         End Get
         Set(ByVal value As Boolean)
-            castled = True
+            castled = value
         End Set
     End Property
 End Class
