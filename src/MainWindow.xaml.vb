@@ -201,6 +201,7 @@ Public Class MainWindow
         SendButton.IsEnabled = True
         NewGameButton.IsEnabled = True
 
+        RemoveHandler PeerNearMe.PeerNearMeChanged, AddressOf PeerNearMeChangedCallback
         AddHandler PeerNearMe.PeerNearMeChanged, AddressOf PeerNearMeChangedCallback
         ' The location canvas stays disabled until a colour is assigned, so a disabled canvas
         ' receives no clicks before a game starts.
@@ -273,7 +274,7 @@ Public Class MainWindow
 
 #Region "Invite Peer"
 
-    Private Sub InvitePeer()
+    Private Async Sub InvitePeer()
         If PeersListBox.SelectedIndex <> -1 Then
             Dim peerNick As String = PeersListBox.SelectedValue.ToString()
             Dim peer As PeerNearMe = Nothing
@@ -286,10 +287,16 @@ Public Class MainWindow
                     peer = nearPeer
                 End If
             Next
+            If peer Is Nothing Then
+                MessageBox.Show(peerNick & " is offline", "P2P Chess", MessageBoxButton.OK, MessageBoxImage.Exclamation)
+                Exit Sub
+            End If
             otherPlayer = peer.Nickname
-            Dim response As PeerInvitationResponse = peer.Invite(p2pChessApp, "Fancy a game of chess?", Nothing)
             WaitResponseGrid.Visibility = Visibility.Visible
             PeersGrid.Opacity = 0.5
+            ' The invitation and the wait below are awaited, so the UI thread stays free and the wait
+            ' panel shows.
+            Dim response As PeerInvitationResponse = Await Task.Run(Function() peer.Invite(p2pChessApp, "Fancy a game of chess?", Nothing))
 
             If response.PeerInvitationResponseType = PeerInvitationResponseType.Accepted Then
                 Dim imgColors As String() = {"White", "Black"}
@@ -298,7 +305,7 @@ Public Class MainWindow
                 ' then sent the other colour.
                 Dim ndx As Integer = rndGen.Next(0, 2)
                 pieceColor = imgColors(ndx)
-                System.Threading.Thread.Sleep(4000)
+                Await Task.Delay(4000)
                 WaitResponseGrid.Visibility = Visibility.Hidden
                 If pieceColor = "White" Then
                     channel.AssignOpponentColor("Black")
@@ -329,6 +336,7 @@ Public Class MainWindow
         Catch ptpEx As PeerToPeerException
             MessageBox.Show("Make sure that you're connected to a local network", "P2P Chess", MessageBoxButton.OK, MessageBoxImage.Error)
             Me.Close()
+            Exit Sub
         End Try
 
         Dim peerApps As PeerApplicationCollection = PeerCollaboration.GetLocalRegisteredApplications()
