@@ -439,8 +439,8 @@ Public Class ChessRules
                             ' King lands at 88 and the rook at 132. Only Left changes; Top stays
                             ' at the starting row. Move is not used, so capture stays False and
                             ' nothing is taken.
-                            Canvas.SetLeft(selectedPiece, 22 + 66)
-                            Canvas.SetLeft(Piece, 44 + 88)
+                            Canvas.SetLeft(selectedPiece, 88)
+                            Canvas.SetLeft(Piece, 132)
                             If TypeOf selectedPiece Is WhiteKing Then
                                 Dim king As WhiteKing = selectedPiece
                                 king.HasCastled = True
@@ -469,7 +469,7 @@ Public Class ChessRules
                             Next
                             ' King lands at 264 and the rook at 220.
                             Canvas.SetLeft(selectedPiece, 264)
-                            Canvas.SetLeft(Piece, 44 + 176)
+                            Canvas.SetLeft(Piece, 220)
                             If TypeOf selectedPiece Is WhiteKing Then
                                 Dim king As WhiteKing = selectedPiece
                                 king.HasCastled = True
