@@ -53,24 +53,24 @@ Public Class MainWindow
     End Sub
 
     Private Sub LoadBlackPieces()
-        For Each dsh As Integer() In BlackCastlesCoords
+        For Each coord As Integer() In BlackCastlesCoords
             Dim blkCastle As New BlackCastle()
-            Canvas.SetLeft(blkCastle, dsh(0))
-            Canvas.SetTop(blkCastle, dsh(1))
+            Canvas.SetLeft(blkCastle, coord(0))
+            Canvas.SetTop(blkCastle, coord(1))
             PiecesCanvas.Children.Add(blkCastle)
         Next
 
-        For Each dsh As Integer() In BlackKnightsCoords
+        For Each coord As Integer() In BlackKnightsCoords
             Dim blkKnight As New BlackKnight
-            Canvas.SetLeft(blkKnight, dsh(0))
-            Canvas.SetTop(blkKnight, dsh(1))
+            Canvas.SetLeft(blkKnight, coord(0))
+            Canvas.SetTop(blkKnight, coord(1))
             PiecesCanvas.Children.Add(blkKnight)
         Next
 
-        For Each dsh As Integer() In BlackBishopsCoords
+        For Each coord As Integer() In BlackBishopsCoords
             Dim blkBishop As New BlackBishop
-            Canvas.SetLeft(blkBishop, dsh(0))
-            Canvas.SetTop(blkBishop, dsh(1))
+            Canvas.SetLeft(blkBishop, coord(0))
+            Canvas.SetTop(blkBishop, coord(1))
             PiecesCanvas.Children.Add(blkBishop)
         Next
 
@@ -100,24 +100,24 @@ Public Class MainWindow
     End Sub
 
     Private Sub LoadWhitePieces()
-        For Each dsh As Integer() In WhiteCastlesCoords
+        For Each coord As Integer() In WhiteCastlesCoords
             Dim whtCastle As New WhiteCastle
-            Canvas.SetLeft(whtCastle, dsh(0))
-            Canvas.SetTop(whtCastle, dsh(1))
+            Canvas.SetLeft(whtCastle, coord(0))
+            Canvas.SetTop(whtCastle, coord(1))
             PiecesCanvas.Children.Add(whtCastle)
         Next
 
-        For Each dsh As Integer() In WhiteKnightsCoords
+        For Each coord As Integer() In WhiteKnightsCoords
             Dim whtKnight As New WhiteKnight
-            Canvas.SetLeft(whtKnight, dsh(0))
-            Canvas.SetTop(whtKnight, dsh(1))
+            Canvas.SetLeft(whtKnight, coord(0))
+            Canvas.SetTop(whtKnight, coord(1))
             PiecesCanvas.Children.Add(whtKnight)
         Next
 
-        For Each dsh As Integer() In WhiteBishopsCoords
+        For Each coord As Integer() In WhiteBishopsCoords
             Dim whtBishop As New WhiteBishop
-            Canvas.SetLeft(whtBishop, dsh(0))
-            Canvas.SetTop(whtBishop, dsh(1))
+            Canvas.SetLeft(whtBishop, coord(0))
+            Canvas.SetTop(whtBishop, coord(1))
             PiecesCanvas.Children.Add(whtBishop)
         Next
 
@@ -126,7 +126,7 @@ Public Class MainWindow
         Canvas.SetTop(whtQueen, WhiteQueenCoord(1))
         PiecesCanvas.Children.Add(whtQueen)
 
-        Dim whtKing As WhiteKing = New WhiteKing
+        Dim whtKing As New WhiteKing
         Canvas.SetLeft(whtKing, WhiteKingCoord(0))
         Canvas.SetTop(whtKing, WhiteKingCoord(1))
         PiecesCanvas.Children.Add(whtKing)
@@ -404,7 +404,7 @@ Public Class MainWindow
     End Sub
 
 #End Region
-#Region "Handel Events"
+#Region "Handle Events"
     ''' <summary>
     ''' Clicks never move pieces directly; the square is sent through the channel, and the board
     ''' changes only when SelectOrMovePiece is invoked on this service.
